@@ -237,7 +237,7 @@ Public Class TextBoxIIDef
             currentNode = doc2.SelectSingleNode("//ExtendedProperties")
 
             Dim docNew As New XmlDocument()
-            docNew.Load(HttpContext.Current.Server.MapPath("DesktopModules\\DNNContentBuilder\\UserControls\\FieldControls\\TextBoxII\\TextBoxIIDef.xml"))
+            docNew.Load(HttpContext.Current.Server.MapPath("DesktopModules\DNNContentBuilder\UserControls\FieldControls\TextBoxII\TextBoxIIDef.xml"))
 
             currentNode.InnerXml = docNew.InnerXml
             xmlDoc.LoadXml(doc2.OuterXml)
