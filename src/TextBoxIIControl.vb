@@ -55,7 +55,7 @@ Imports DNNContentBuilder.Attributes
     End Sub
     Public Function GetValue(ByVal XML As String) As String Implements IFormlet.GetValue
         Dim doc As New XmlDocument
-        ' Left unset so that parsing the XML never fetches DTDs or other external resources.
+        ' Set to Nothing so that parsing the XML never fetches DTDs or other external resources.
         doc.XmlResolver = Nothing
         doc.LoadXml(XML)
 
