@@ -231,16 +231,13 @@ Public Class TextBoxIIDef
         ' No MaxLength node means the field has no TextBoxII options yet, so defaults from
         ' TextBoxIIDef.xml replace the ExtendedProperties content.
         If currentNode Is Nothing Then
-            Dim doc2 As New XmlDocument()
-            doc2.XmlResolver = Nothing
-            doc2.LoadXml(parXML)
-            currentNode = doc2.SelectSingleNode("//ExtendedProperties")
+            currentNode = doc.SelectSingleNode("//ExtendedProperties")
 
             Dim docNew As New XmlDocument()
             docNew.Load(HttpContext.Current.Server.MapPath("DesktopModules\DNNContentBuilder\UserControls\FieldControls\TextBoxII\TextBoxIIDef.xml"))
 
             currentNode.InnerXml = docNew.InnerXml
-            xmlDoc.LoadXml(doc2.OuterXml)
+            xmlDoc.LoadXml(doc.OuterXml)
         Else
             xmlDoc.LoadXml(parXML)
 
